@@ -74,6 +74,27 @@ namespace BrameNo
             // leaves the panel empty and the window open.
             switch (tipas)
             {
+                case 1:
+                    if (args.Length == 4)
+                    {
+                        try
+                        {
+                            Text = Program.TranslateText("WFILETITLE", "Fendezo - rašymas į failą");
+                            UCLogToFile ucLog = new UCLogToFile();
+                            AddControl(ucLog);
+                            prn = ucLog.WriteToFile(psw, args[2], args[3]);
+                            if (prn != "") ok = false;
+                        }
+                        catch (System.SystemException ex)
+                        {
+                            prn = ex.Message.ToString();
+                            ok = false;
+                            return;
+                        }
+                        Close();
+                        Application.Exit();
+                    }
+                    break;
                 case 2:
                     // With 14 arguments, args[2..8] are text fields, args[9] is the port,
                     // args[10..11] are text, args[12] is the SSL flag and args[13] is last.

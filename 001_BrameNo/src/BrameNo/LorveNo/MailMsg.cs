@@ -87,6 +87,12 @@ namespace BrameNo.LorveNo {
             set;
         }
 
+        // "HIGH", "NORMAL", "LOW" or ""
+        public String Priority {
+            get;
+            set;
+        }
+
 
     }
 

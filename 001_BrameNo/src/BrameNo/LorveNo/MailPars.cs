@@ -8,8 +8,8 @@ using Fendezo32RS;
 
 namespace BrameNo.LorveNo {
     /// <summary>
-    /// Per-user mail settings, stored as six lines in Program.ConfigFile: host, port, "true" or
-    /// "false", email, username and encrypted password.
+    /// Per-user mail settings, stored as seven lines in Program.ConfigFile: host, port, "true" or
+    /// "false", email, username, encrypted password and default priority.
     /// </summary>
     public class MailPars {
 
@@ -30,6 +30,7 @@ namespace BrameNo.LorveNo {
         private string username = "";
         private string encPsw = "";
         private string psw = "";
+        private string defaultPriority = "";
 
 
         // Parameters should be read from configuration file
@@ -39,7 +40,7 @@ namespace BrameNo.LorveNo {
                     StreamReader sr = new StreamReader(Program.ConfigFile);
                     // Lines are read in the fixed order WriteToFile writes them. A shorter file
                     // leaves the remaining fields at their defaults.
-                    for (int i = 0; i < 6; i++) {
+                    for (int i = 0; i < 7; i++) {
                         if (!sr.EndOfStream) {
                             switch (i) {
                                 case 0:
@@ -85,6 +86,9 @@ namespace BrameNo.LorveNo {
                                         this.Psw = "";
                                     }
                                     break;
+                                case 6:
+                                    this.DefaultPriority = sr.ReadLine();
+                                    break;
 
                             }
                         }
@@ -114,7 +118,7 @@ namespace BrameNo.LorveNo {
                 // Overwrites the whole file. Encoding.UTF8 writes a byte order mark, which
                 // StreamReader's default detection removes before reading Host.
                 StreamWriter sw = new StreamWriter(Program.ConfigFile, false, Encoding.UTF8);
-                // This order must match cases 0 to 5 in ReadFromFile.
+                // This order must match cases 0 to 6 in ReadFromFile.
                 sw.WriteLine(host);
                 sw.WriteLine(port.ToString());
                 if (ssl) {
@@ -127,6 +131,7 @@ namespace BrameNo.LorveNo {
                 sw.WriteLine(username);
                 string encPsw = DP.Protect(psw, mpentr, DataProtectionScope.CurrentUser);
                 sw.WriteLine(encPsw);
+                sw.WriteLine(defaultPriority);
                 sw.Close();
             }
         }
@@ -138,6 +143,7 @@ namespace BrameNo.LorveNo {
         public string Username { get { return username; } set { username = value; } }
         public string EncPsw { get { return encPsw; } set { encPsw = value; } }
         public string Psw { get { return psw; } set { psw = value; } }
+        public string DefaultPriority { get { return defaultPriority; } set { defaultPriority = value; } }
 
         /// <summary>
         /// Port 465 with SSL gives "host - prievadas 465 (SSL)". Without SSL, a trailing space

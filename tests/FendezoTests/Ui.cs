@@ -1,0 +1,70 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using BrameNo;
+using BrameNo.LorveNo;
+
+namespace FendezoTests
+{
+    /// <summary>
+    /// Starts the windows as the programs do and reaches into them by control name.
+    /// </summary>
+    public static class Ui
+    {
+        public static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true).Single();
+        }
+
+        public static void Pump()
+        {
+            for (int i = 0; i < 5; i++) Application.DoEvents();
+        }
+
+        public static FMain StartFendezoMail(params string[] args)
+        {
+            FMain form = new FMain(args);
+            form.Show();
+            Pump();
+            return form;
+        }
+
+        /// <summary>Runs action on the first open form of type T once it is shown (also inside ShowDialog).</summary>
+        public static void WhenShown<T>(Action<T> action) where T : Form
+        {
+            Timer timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                T form = Application.OpenForms.OfType<T>().LastOrDefault(f => f.Visible);
+                if (form == null) return;
+                timer.Stop();
+                timer.Dispose();
+                action(form);
+            };
+            timer.Start();
+        }
+
+        public static string ConfigFile
+        {
+            get { return (string)typeof(FMain).Assembly.GetType("BrameNo.Program").GetProperty("ConfigFile").GetValue(null); }
+        }
+
+        public static void ResetTranslations()
+        {
+            typeof(FMain).Assembly.GetType("BrameNo.Program").GetField("dictionary", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
+        }
+
+        public static string TranslationFile
+        {
+            get { return (string)typeof(FMain).Assembly.GetType("BrameNo.Program").GetProperty("TranslationFile").GetValue(null); }
+        }
+
+        public static void StoreSettings(int port, string priority = "NORMAL")
+        {
+            MailPars pars = new MailPars(false) { Host = "127.0.0.1", Port = port, SSL = false, Email = "sender@example.com", Username = "sender@example.com", Psw = "secret", DefaultPriority = priority };
+            pars.Save();
+        }
+    }
+}
