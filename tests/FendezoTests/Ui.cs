@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -44,6 +45,32 @@ namespace FendezoTests
                 action(form);
             };
             timer.Start();
+        }
+
+        /// <summary>Runs action, closing each message box it shows; returns their texts.</summary>
+        public static List<string> Messages(Action action)
+        {
+            List<string> texts = new List<string>();
+            Timer closer = new Timer { Interval = 50 };
+            closer.Tick += (s, e) =>
+            {
+                foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").ToList())
+                {
+                    texts.Add((string)box.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box));
+                    box.Close();
+                }
+            };
+            closer.Start();
+            try
+            {
+                action();
+                Pump();
+            }
+            finally
+            {
+                closer.Dispose();
+            }
+            return texts;
         }
 
         public static string ConfigFile

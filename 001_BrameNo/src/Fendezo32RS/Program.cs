@@ -72,7 +72,7 @@ namespace Fendezo32RS {
                                         if (args.Length == 7) {
                                             ruoz = args[6].ToString();
                                         }
-                                        Application.Run(new FMain(args[2].ToString(), args[3].ToString(), args[4].ToString(), args[5].ToString(), "", ruoz));
+                                        RunReport(args, ruoz);
                                         break;
                                     default:
                                         String sm2 = "Netinkamas paleidimo parametrų skaičius (" + args[2].ToString() + ")";
@@ -114,6 +114,13 @@ namespace Fendezo32RS {
             }
 
 
+        }
+
+        // FMain is created outside Main, so that Main itself runs without the Report Viewer
+        // assembly: a runtime may resolve FMain's field types when it compiles the method that
+        // creates it.
+        private static void RunReport(String[] args, String ruoz) {
+            Application.Run(new FMain(args[2].ToString(), args[3].ToString(), args[4].ToString(), args[5].ToString(), "", ruoz));
         }
 
         private static bool CheckIfReportViewer2010IsInstalled() {

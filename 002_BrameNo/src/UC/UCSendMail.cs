@@ -13,6 +13,7 @@ namespace BrameNo.UC
     public class UCSendMail : UserControl
     {
         FMain parentForm;
+        Fendezo32RS.Events.CloseWindow closeWindow;
         private bool ok=true;
         private string from;
         private string to;
@@ -130,6 +131,23 @@ namespace BrameNo.UC
             }
             // Runs after FillControls, so the priority radio buttons follow the configured
             // default, not the designer's Normal.
+            ReadMailPars();
+        }
+
+        /// <summary>
+        /// Langas, kurį atidaro pati programa (be rakto): Cancel uždaro tik jį per closeWindow
+        /// </summary>
+        public UCSendMail(Fendezo32RS.Events.CloseWindow closeWindow, string to, string cc, string bcc, string subject, string body, string attachFile)
+        {
+            this.closeWindow = closeWindow;
+            this.to = to;
+            this.cc = cc;
+            this.bcc = bcc;
+            this.subject = subject;
+            this.body = body;
+            this.attachFile = attachFile;
+            InitializeComponent();
+            FillControls();
             ReadMailPars();
         }
 
@@ -274,8 +292,14 @@ namespace BrameNo.UC
         /// </summary>
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            // Cancel closes the parent form when there is one and then ends the whole application.
+            // With a CloseWindow only that window closes; otherwise Cancel closes the parent form
+            // when there is one and then ends the whole application.
             ok = false;
+            if (closeWindow != null)
+            {
+                closeWindow.Close();
+                return;
+            }
             if (parentForm != null)
                 parentForm.Close();
             Application.Exit();
