@@ -2,11 +2,14 @@
 # Installs what is missing, builds every project, runs every test; ends with "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
-if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null; then
-  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! dpkg -s printer-driver-cups-pdf >/dev/null 2>&1; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb cups printer-driver-cups-pdf >/dev/null || exit 1
 fi
+# A PDF printer as the default printer; its files land in ~/PDF.
+pgrep -x cupsd >/dev/null || cupsd
+lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null && lpadmin -d PDF; }
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
-for project in 002_BrameNo/src/BrameNo.csproj tests/FendezoTests/FendezoTests.csproj; do
+for project in 002_BrameNo/src/BrameNo.csproj 001_BrameNo/src/Fendezo32RS/Fendezo32RS.csproj tests/FendezoTests/FendezoTests.csproj; do
   if ! log=$(dotnet build "$project" -nologo -v q 2>&1); then
     echo "$log" | grep -E "error" | sort -u; echo "build failed: $project"; echo "0 passed, 1 failed"; exit 1
   fi
