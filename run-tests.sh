@@ -9,7 +9,8 @@ fi
 pgrep -x cupsd >/dev/null || cupsd
 lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null && lpadmin -d PDF; }
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
-for project in 002_BrameNo/src/BrameNo.csproj 001_BrameNo/src/Fendezo32RS/Fendezo32RS.csproj tests/FendezoTests/FendezoTests.csproj; do
+for project in 002_BrameNo/src/BrameNo.csproj 001_BrameNo/src/Fendezo32RS/Fendezo32RS.csproj tests/FendezoTests/FendezoTests.csproj \
+    003_ValiutuKursailbEuroWS/src/ValiutuKursailbEuroWS.vbproj tests/FxRatesTests/FxRatesTests.vbproj; do
   if ! log=$(dotnet build "$project" -nologo -v q 2>&1); then
     echo "$log" | grep -E "error" | sort -u; echo "build failed: $project"; echo "0 passed, 1 failed"; exit 1
   fi
@@ -20,7 +21,7 @@ trap 'kill $xvfb 2>/dev/null' EXIT
 sleep 1
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 passed=0; failed=0
-for dll in tests/FendezoTests/bin/Debug/net48/FendezoTests.dll; do
+for dll in tests/FendezoTests/bin/Debug/net48/FendezoTests.dll tests/FxRatesTests/bin/Debug/net48/FxRatesTests.dll; do
   out=$(cd "$(dirname "$dll")" && DISPLAY=:97 timeout 1200 mono "$runner" "$(basename "$dll")" -noshadow 2>&1)
   code=$?
   echo "$out" | grep -vE '^\s+at ' | grep -vE '^\s*$' | tail -n 40
