@@ -73,7 +73,7 @@ namespace BrameNo.UC
 
                     if (Program.getDictionary().TryGetValue(tag, out text))
                     {
-                        this.Text = text;
+                        c.Text = text;
                     }
                 }
                 if (c.Controls.Count > 0)
@@ -86,7 +86,7 @@ namespace BrameNo.UC
                             string text = "";
                             if (Program.getDictionary().TryGetValue(tag, out text))
                             {
-                                this.Text = text;
+                                c2.Text = text;
                             }
                         }
                     }

@@ -114,10 +114,10 @@ namespace BrameNo.UC
                     sendInfo.SendInfoH += new BrameNo.EHCommon.SendInfo.SendInfoHandler(sendInfo_SendInfoH);
                     string err = BrameNo.Common.MailSender.SendMailMsg(sendInfo, mailPars, singleMailMsg);
 
-                    // An empty error string marks success; the two boolean arguments are passed in
-                    // opposite order for failure and success, and the sender settings are stored
-                    // with each result.
-                    if (err.Length > 0)
+                    // Only "OK" marks success; the two boolean arguments are passed in opposite
+                    // order for failure and success, and the sender settings are stored with each
+                    // result.
+                    if (err != "OK")
                         ta.MailSendRezUpd((Int32)Int32.Parse(MSendSarID), DateTime.Now, err, true, false, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
                     else
                         ta.MailSendRezUpd((Int32)Int32.Parse(MSendSarID), DateTime.Now, err, false, true, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
