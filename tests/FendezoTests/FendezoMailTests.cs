@@ -71,6 +71,13 @@ namespace FendezoTests
                 Assert.Equal(2, attachments.Items.Count);
                 attachments.SelectedIndex = 1;
                 Ui.Find<Button>(main, "btnRemove").PerformClick();
+                string added = Path.GetTempFileName(), replacement = Path.GetTempFileName();
+                Ui.ChooseFile(added, "Open");
+                Ui.Find<Button>(main, "btnAdd").PerformClick();
+                attachments.SelectedIndex = 1;
+                Ui.ChooseFile(replacement, "Open");
+                attachments.GetType().GetMethod("OnDoubleClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(attachments, new object[] { EventArgs.Empty });
+                Assert.Equal(new[] { first, replacement }, attachments.Items.Cast<string>());
                 Ui.Find<RadioButton>(main, "rbtnLowPriority").Checked = true;
                 Ui.Find<Button>(main, "btnSend").PerformClick();
 
@@ -80,7 +87,9 @@ namespace FendezoTests
                 Assert.Contains("Subject: Subject line", mail.Data);
                 Assert.Contains("X-Priority: 5", mail.Data);
                 Assert.Contains(Path.GetFileName(first), mail.Data);
+                Assert.Contains(Path.GetFileName(replacement), mail.Data);
                 Assert.DoesNotContain(Path.GetFileName(second), mail.Data);
+                Assert.DoesNotContain(Path.GetFileName(added), mail.Data);
                 Ui.Find<Button>(main, "btnCancel").PerformClick();
                 Assert.True(main.IsDisposed || !main.Visible);
             }

@@ -44,15 +44,6 @@ namespace FendezoTests
             return output.ToString().Trim();
         }
 
-        static void SaveAs(string path)
-        {
-            Ui.WhenShown<Form>(dialog =>
-            {
-                dialog.Controls.OfType<ComboBox>().Single(c => c.Text == "" || path.EndsWith(c.Text)).Text = path;
-                dialog.Controls.OfType<Button>().Single(b => b.Text == "Save").PerformClick();
-            });
-        }
-
         [Fact]
         public void StartChecksShowTheirMessages()
         {
@@ -120,7 +111,7 @@ namespace FendezoTests
             Assert.Equal("MS Word", Ui.Find<ListBox>(main, "lbxFailoTipas").SelectedItem);
 
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + "Saskaita");
-            SaveAs(path);
+            Ui.ChooseFile(path, "Save");
             Ui.Find<Button>(main, "btnExport").PerformClick();
             Assert.Contains("Nr = 5", File.ReadAllText(path + ".doc"));
             Ui.Find<ListBox>(main, "lbxFailoTipas").SelectedItem = "PDF";

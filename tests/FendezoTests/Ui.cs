@@ -73,6 +73,23 @@ namespace FendezoTests
             return texts;
         }
 
+        /// <summary>Answers the next file dialog with path, through its file name box and the given button.</summary>
+        public static void ChooseFile(string path, string button)
+        {
+            Timer timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                Form dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && f.Controls.OfType<Button>().Any(b => b.Text == button));
+                if (dialog == null) return;
+                Label label = dialog.Controls.OfType<Label>().Single(l => l.Text == "File name:");
+                dialog.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = path;
+                timer.Stop();
+                timer.Dispose();
+                dialog.Controls.OfType<Button>().Single(b => b.Text == button).PerformClick();
+            };
+            timer.Start();
+        }
+
         public static string ConfigFile
         {
             get { return (string)typeof(FMain).Assembly.GetType("BrameNo.Program").GetProperty("ConfigFile").GetValue(null); }
