@@ -7,6 +7,7 @@ if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! dpkg -s pri
 fi
 # A PDF printer as the default printer; its files land in ~/PDF.
 pgrep -x cupsd >/dev/null || cupsd
+for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done
 lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null && lpadmin -d PDF; }
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 for project in 002_BrameNo/src/BrameNo.csproj 001_BrameNo/src/Fendezo32RS/Fendezo32RS.csproj tests/FendezoTests/FendezoTests.csproj \
