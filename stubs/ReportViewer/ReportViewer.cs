@@ -52,6 +52,7 @@ namespace Microsoft.Reporting.WinForms
             try
             {
                 output.Text = CurrentReport.RenderText().Replace("\r\n", "\n").Replace("\n", Environment.NewLine);
+                output.Select(0, 0);
             }
             catch (Exception ex)
             {
