@@ -1,6 +1,7 @@
 // Stand-in for the Report Viewer control: shows the report's plain text rendering, and prints it through the
 // system's print and page setup dialogs.
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Drawing.Printing;
@@ -73,20 +74,20 @@ namespace Microsoft.Reporting.WinForms
                 DialogResult result = dialog.ShowDialog(this);
                 if (result == DialogResult.OK)
                 {
-                    string[] lines = CurrentReport.RenderText().Replace("\r", "").TrimEnd().Split('\n');
+                    List<MemoryStream> pages = new List<MemoryStream>();
+                    Warning[] warnings;
+                    CurrentReport.Render("Image", null, (name, extension, encoding, mimeType, willSeek) =>
+                    {
+                        MemoryStream page = new MemoryStream();
+                        pages.Add(page);
+                        return page;
+                    }, out warnings);
                     int next = 0;
                     document.PrintPage += (s, e) =>
                     {
-                        using (Font font = new Font(FontFamily.GenericMonospace, 10))
-                        {
-                            float y = e.MarginBounds.Top;
-                            while (next < lines.Length && y + font.GetHeight(e.Graphics) <= e.MarginBounds.Bottom)
-                            {
-                                e.Graphics.DrawString(lines[next++], font, Brushes.Black, e.MarginBounds.Left, y);
-                                y += font.GetHeight(e.Graphics);
-                            }
-                        }
-                        e.HasMorePages = next < lines.Length;
+                        pages[next].Position = 0;
+                        using (Image page = Image.FromStream(pages[next++])) e.Graphics.DrawImage(page, e.MarginBounds);
+                        e.HasMorePages = next < pages.Count;
                     };
                     document.Print();
                 }
