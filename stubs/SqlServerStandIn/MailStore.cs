@@ -1,5 +1,6 @@
 // Stand-in for SQL Server: the mail queue table, kept in an XML data file that is loaded at start and written
-// back after every change, and the three stored procedures that the mail windows call.
+// back after every change, and the three stored procedures that the mail windows call. Every mail has its own
+// MailSendSarID; mails sent together share a BatchID.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -20,11 +21,12 @@ namespace SqlServerStandIn
         {
             this.file = file;
             mails = data.Tables.Add("Mail");
-            foreach (string column in QueueColumns.Concat(ResultColumns)) mails.Columns.Add(column);
+            foreach (string column in QueueColumns.Concat(ResultColumns).Concat(new[] { "BatchID" })) mails.Columns.Add(column);
             data.ReadXml(file, XmlReadMode.IgnoreSchema);
         }
 
-        /// <summary>Runs a procedure with its named parameters; returns the rows it selects (or null) and how many rows it touched.</summary>
+        /// <summary>Runs a procedure with its named parameters; returns the rows it selects (or null) and how many rows it touched.
+        /// MailSendInitSel selects the mail with the id and, after it, the other mails of its batch; the updates change that mail alone.</summary>
         public List<object[]> Run(string procedure, Dictionary<string, object> parameters, out int affected)
         {
             if (procedure != "MailSendInitSel" && procedure != "MailSendInfoUpd" && procedure != "MailSendRezUpd")
@@ -37,6 +39,8 @@ namespace SqlServerStandIn
                 switch (procedure)
                 {
                     case "MailSendInitSel":
+                        string batch = rows.Select(r => r["BatchID"] as string).FirstOrDefault();
+                        rows = rows.Concat(mails.Select().Where(r => batch != null && r["BatchID"] as string == batch && !rows.Contains(r))).ToArray();
                         return rows.Select(r => QueueColumns.Select(c => c == "MailSendSarID" ? (object)int.Parse((string)r[c]) : r[c]).ToArray()).ToList();
                     case "MailSendInfoUpd":
                         Update(rows, parameters, QueueColumns.Skip(1));

@@ -13,19 +13,23 @@ namespace FendezoTests
     public sealed class MailQueueTests : IDisposable
     {
         readonly string dataFile = Path.GetTempFileName();
-        readonly TdsServer server;
-        readonly string connection;
+        TdsServer server;
 
         public MailQueueTests()
         {
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MailSendSar.xml"), dataFile, true);
+        }
+
+        /// <summary>Starts the stand-in on the data file as it stands now; returns its connection string.</summary>
+        string Connect()
+        {
             server = new TdsServer(0, new MailStore(dataFile));
-            connection = "Data Source=127.0.0.1," + server.Port + ";Initial Catalog=PrData40D;User ID=fendezo;Password=fendezo";
+            return "Data Source=127.0.0.1," + server.Port + ";Initial Catalog=PrData40D;User ID=fendezo;Password=fendezo";
         }
 
         public void Dispose()
         {
-            server.Stop();
+            server?.Stop();
         }
 
         DataRow[] Stored(string id)
@@ -38,6 +42,7 @@ namespace FendezoTests
         [Fact]
         public void QueuedMailIsShownEditedSentAndRecorded()
         {
+            string connection = Connect();
             File.WriteAllLines(Ui.TranslationFile, new[] { "SEND=Send now" });
             Ui.ResetTranslations();
             using (SmtpListener smtp = new SmtpListener())
@@ -64,6 +69,7 @@ namespace FendezoTests
         public void FailedSendIsRecordedWithItsError()
         {
             Ui.StoreSettings(1);
+            string connection = Connect();
             FMain main = Ui.StartFendezoMail("3", "ACCESS_KEY_PLACEHOLDER", "1", connection, "1");
             Ui.Find<Button>(main, "btnSend").PerformClick();
             DataRow row = Stored("1").Single();
@@ -76,6 +82,7 @@ namespace FendezoTests
         public void UnknownIdOrWrongVersionShowsItsMessageAndEnds()
         {
             FMain main = null;
+            string connection = Connect();
             Assert.Equal("Negauti duomenys iš duomenų bazės", Ui.Messages(() => main = Ui.StartFendezoMail("3", "ACCESS_KEY_PLACEHOLDER", "1", connection, "99")).Single());
             Assert.True(main.IsDisposed);
             Assert.StartsWith("Netinkama FendezoMail.exe versija", Ui.Messages(() => main = Ui.StartFendezoMail("3", "ACCESS_KEY_PLACEHOLDER", "7", connection, "1")).Single());
@@ -83,14 +90,23 @@ namespace FendezoTests
         }
 
         [Fact]
-        public void AutomaticModeSendsEveryQueuedMailAndRecordsIt()
+        public void AutomaticModeSendsEveryMailOfTheBatchAndRecordsEachResult()
         {
+            DataSet data = new DataSet();
+            data.ReadXml(dataFile);
+            string missing = Path.Combine(Path.GetTempPath(), "missing-attachment.pdf");
+            data.Tables[0].Select().Single(r => (string)r["MailSendSarID"] == "3")["AttachPath"] = missing;
+            data.WriteXml(dataFile);
             using (SmtpListener smtp = new SmtpListener())
             {
                 Ui.StoreSettings(smtp.Port);
-                FMain main = Ui.StartFendezoMail("5", "<LAUNCH_KEY>", "1", connection, "2");
-                Assert.Equal(new[] { "first@example.com", "second@example.com" }, smtp.Mails.Select(m => m.Recipients.Single()));
-                Assert.All(Stored("2"), row => Assert.Equal(new[] { "True", "False" }, new[] { row["IsSent"], row["IsError"] }));
+                FMain main = Ui.StartFendezoMail("5", "<LAUNCH_KEY>", "1", Connect(), "2");
+                Assert.Equal("first@example.com", smtp.Mails.Single().Recipients.Single());
+                DataRow sent = Stored("2").Single();
+                Assert.Equal(new[] { "OK", "True", "False" }, new[] { sent["ErrMessage"], sent["IsSent"], sent["IsError"] });
+                DataRow failed = Stored("3").Single();
+                Assert.Contains(missing, failed["ErrMessage"].ToString());
+                Assert.Equal(new[] { "False", "True" }, new[] { failed["IsSent"], failed["IsError"] });
                 Assert.True(main.IsDisposed);
             }
         }
