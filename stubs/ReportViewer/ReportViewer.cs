@@ -86,7 +86,12 @@ namespace Microsoft.Reporting.WinForms
                     document.PrintPage += (s, e) =>
                     {
                         pages[next].Position = 0;
-                        using (Image page = Image.FromStream(pages[next++])) e.Graphics.DrawImage(page, e.MarginBounds);
+                        using (Image page = Image.FromStream(pages[next++]))
+                        {
+                            // Scaled to fit the margins with the page's own proportions, whatever the paper's orientation.
+                            float scale = Math.Min((float)e.MarginBounds.Width / page.Width, (float)e.MarginBounds.Height / page.Height);
+                            e.Graphics.DrawImage(page, e.MarginBounds.Left, e.MarginBounds.Top, page.Width * scale, page.Height * scale);
+                        }
                         e.HasMorePages = next < pages.Count;
                     };
                     document.Print();
