@@ -2,9 +2,11 @@
 # Installs what is missing, builds every project, runs every test; ends with "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
-if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! dpkg -s printer-driver-cups-pdf >/dev/null 2>&1; then
-  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb cups printer-driver-cups-pdf >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! dpkg -s printer-driver-cups-pdf fonts-liberation >/dev/null 2>&1; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb cups printer-driver-cups-pdf fonts-liberation >/dev/null || exit 1
 fi
+# Mono draws the windows' 13 px labels only in a font that fits them: Liberation Sans for "Microsoft Sans Serif".
+cmp -s fontconfig/35-microsoft-sans-serif.conf /etc/fonts/conf.d/35-microsoft-sans-serif.conf || cp fontconfig/35-microsoft-sans-serif.conf /etc/fonts/conf.d/
 # A PDF printer as the default printer; its files land in ~/PDF.
 pgrep -x cupsd >/dev/null || cupsd
 for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done

@@ -51,11 +51,12 @@ namespace BrameNo
         }
         /// <summary>
         /// Form.Size is set first so the anchored pnlMain resizes before its size is copied to the
-        /// new control. MinimumSize still clamps the form: a 150x150 control gives a 576x662 form.
+        /// new control. The form is never smaller than its MinimumSize: a 150x150 control gives a
+        /// 576x662 form.
         /// </summary>
         private void AddControl(Control ctl)
         {
-            Size = ctl.Size;
+            Size = new Size(Math.Max(ctl.Width, MinimumSize.Width), Math.Max(ctl.Height, MinimumSize.Height));
             foreach (Control c in pnlMain.Controls)
             {
                 c.Dispose();

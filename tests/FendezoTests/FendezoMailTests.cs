@@ -105,6 +105,8 @@ namespace FendezoTests
             FMain three = Ui.StartFendezoMail("2", Key, "x");
             Assert.Equal("", Ui.Find<TextBox>(three, "tbxTo").Text);
             Assert.Equal("127.0.0.1 - prievadas 25 ", Ui.Find<TextBox>(three, "tbxHostPortSSL").Text);
+            Button send = Ui.Find<Button>(three, "btnSend");
+            Assert.True(three.ClientRectangle.Contains(three.RectangleToClient(send.RectangleToScreen(send.ClientRectangle))));
             nine.Close();
             three.Close();
         }

@@ -126,11 +126,11 @@ namespace Fendezo32RS
 
             lblVersija.Text = v;
 
-            // The form and the viewer stay disabled until FMain_Load has prepared the report; it
-            // enables them at the end.
+            // The viewer stays disabled until FMain_Load has prepared the report; it enables it at the
+            // end. The form itself stays enabled: Mono leaves a maximized window that was disabled at
+            // creation disabled for good, and no mouse click reaches its controls.
             viewerInstance.RenderingComplete += new RenderingCompleteEventHandler(viewerInstance_RenderingComplete);
             viewerInstance.Enabled = false;
-            this.Enabled = false;
         }
         /// <summary>
         /// The list texts are matched word for word by GetFileType and GetFileTypeExtension. The
