@@ -152,7 +152,12 @@ namespace FendezoTests
         [Fact]
         public void UrlModeRunsToItsLaunchAndCloses()
         {
-            FMain main = Ui.StartFendezoMail("4", "EXTENSION_ACCESS_KEY_PLACEHOLDER", "1", "http://localhost/");
+            FMain main = new FMain(new[] { "4", "EXTENSION_ACCESS_KEY_PLACEHOLDER", "1", "http://localhost/" });
+            string shown = null;
+            main.FormClosing += (s, e) => shown = Ui.Find<Label>(main, "lblMSG").Text;
+            main.Show();
+            Ui.Pump();
+            Assert.Equal("Atidaromas Microsoft Edge...\n\nhttp://localhost/", shown);
             Assert.True(main.IsDisposed);
         }
 
@@ -170,18 +175,12 @@ namespace FendezoTests
         [Fact]
         public void FewerThanTwoArgumentsListThem()
         {
+            Ui.Pump(); // Mono: the quit an earlier Application.Exit queued would end the message box's loop
             bool testFormShown = false;
-            Timer closer = new Timer { Interval = 50 };
-            closer.Tick += (s, e) =>
-            {
-                Form last = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible);
-                if (last is FTest) { testFormShown = true; closer.Stop(); }
-                if (last != null) last.Close();
-            };
-            closer.Start();
-            typeof(FMain).Assembly.EntryPoint.Invoke(null, new object[] { new[] { "only" } });
-            closer.Dispose();
+            Ui.WhenShown<FTest>(form => { testFormShown = true; form.Close(); });
+            string listed = Ui.Messages(() => typeof(FMain).Assembly.EntryPoint.Invoke(null, new object[] { new[] { "only" } })).Single();
             Assert.True(testFormShown);
+            Assert.Equal("1\n\n'only'\n", listed);
         }
 
         [Fact]
