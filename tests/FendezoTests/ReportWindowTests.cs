@@ -91,11 +91,19 @@ namespace FendezoTests
             Assert.StartsWith("Klaida nustatant parametrus (Nr > abc): ", message);
             Assert.Contains("Kodas = A", Shown(main));
             main.Close();
-            Assert.Matches("^Nerastas .*Reports.Nera\\.rdl failas$", Ui.Messages(() => StartReport("Reports\\Nera.rdl", "Nr=1")).Single());
             Assert.StartsWith("Klaida kuriant duomenų šaltinį: ", Ui.Messages(() => StartReport("Reports\\Sarasas.rdl", "Nr=1").Close()).First());
             main = new FMain("Local", "Provider=SQLOLEDB", "Reports\\Pardavimai.rdl", "Nr=5&", "", "");
             Assert.Throws<ObjectDisposedException>(() => main.Show());
             Assert.True(main.IsDisposed);
+            main = new FMain("Local", "Provider=SQLOLEDB", "Reports\\Nera.rdl", "Nr=1", "", "");
+            Assert.Matches("^Nerastas .*Reports.Nera\\.rdl failas$", Ui.Messages(() => Record.Exception(() => main.Show())).Single());
+            Assert.True(main.IsDisposed);
+            main = new FMain("local", "Provider=SQLOLEDB", "Reports\\Pardavimai.rdl", "Nr=5", "", "");
+            Assert.Equal("Tokio ataskaitos tipo atidaryti negalima, jo atidarymas nėra numatytas", Ui.Messages(() => Record.Exception(() => main.Show())).Single());
+            Assert.True(main.IsDisposed);
+            Assert.Empty(Ui.Messages(() => main = StartReport("Reports\\Pardavimai.rdl", "")));
+            Assert.Contains("Subreport Detales", Shown(main));
+            main.Close();
         }
 
         [Fact]

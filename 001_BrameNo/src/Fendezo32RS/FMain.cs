@@ -26,8 +26,8 @@ namespace Fendezo32RS
 
         string[] inputParam;
 
-        List<string> inputParamNames;
-        List<string> inputParamValues;
+        List<string> inputParamNames = new List<string>();
+        List<string> inputParamValues = new List<string>();
         List<string> exportTypes;
 
         bool loaded, exit;
@@ -717,9 +717,9 @@ namespace Fendezo32RS
             return failoTipas;
         }
         /// <summary>
-        /// Renders the current report into filePath, overwriting any file there. Returns false only
-        /// when no report mode is set. Render and write failures are shown in a message box, and
-        /// the method still returns true.
+        /// Renders the current report into filePath, overwriting any file there. Returns false when
+        /// no report mode is set or when rendering or writing fails; failures are shown in a
+        /// message box.
         /// </summary>
         public bool ExportFile(ReportViewer viewer, string exportType, string filePath)
         {
@@ -760,11 +760,13 @@ namespace Fendezo32RS
                 } else
                 {
                     MessageBox.Show("Klaida eksportuojant: nepavyko suformuoti failo informacijos", GlbSettings.AppName);
+                    return false;
                 }
             }
             catch (Exception ex)
             {
                 MessageBox.Show("Klaida eksportuojant: " + ex.Message, GlbSettings.AppName);
+                return false;
             }
 
             return true;
@@ -919,6 +921,7 @@ namespace Fendezo32RS
             {
                 Close();
                 System.Windows.Forms.Application.Exit();
+                return;
             }
 
             this.Cursor = Cursors.WaitCursor;
@@ -965,8 +968,16 @@ namespace Fendezo32RS
                     {
                         exit = true;
                         MessageBox.Show("Tokio ataskaitos tipo atidaryti negalima, jo atidarymas nėra numatytas", GlbSettings.AppName);
-                        return;
+                        break;
                     }
+            }
+
+            // A missing report file or an unknown report type closes the program after its message.
+            if (exit)
+            {
+                Close();
+                System.Windows.Forms.Application.Exit();
+                return;
             }
 
             this.Refresh();

@@ -28,7 +28,10 @@ namespace BrameNo.Common
             {
                 if (sendInfoH != null) sendInfoH.SendText("Prašome palaukti, vykdomas el. laiško siuntimas...");
 
-                MailMessage mailMessage = new MailMessage();
+                // The message, its attachments and the client are disposed when the method
+                // returns, also after an error or a missing file, so the attached files are closed.
+                using MailMessage mailMessage = new MailMessage();
+                using AttachmentCollection attachments = mailMessage.Attachments;
 
                 // TO
                 for (int i = 0; i < to.Length; i++)
@@ -78,7 +81,7 @@ namespace BrameNo.Common
                     }
 
                 // Sukuriam SMTP klientą
-                SmtpClient smtp = new SmtpClient(host, port);
+                using SmtpClient smtp = new SmtpClient(host, port);
                 var loginInfo = new NetworkCredential(user, password);
                 smtp.Credentials = loginInfo;
 

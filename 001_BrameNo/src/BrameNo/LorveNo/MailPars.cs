@@ -37,7 +37,7 @@ namespace BrameNo.LorveNo {
         private void ReadFromFile() {
             if (Program.ConfigFile != "") {
                 if (System.IO.File.Exists(Program.ConfigFile)) {
-                    StreamReader sr = new StreamReader(Program.ConfigFile);
+                    using StreamReader sr = new StreamReader(Program.ConfigFile);
                     // Lines are read in the fixed order WriteToFile writes them. A shorter file
                     // leaves the remaining fields at their defaults.
                     for (int i = 0; i < 7; i++) {
