@@ -112,8 +112,8 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            // Only SystemException is caught; its message is kept in prn and OK
-                            // reads false.
+                            // Only SystemException is caught; its message is kept in prn, shown
+                            // once Execute returns, and OK reads false.
                             prn = ex.Message.ToString();
                             ok = false;
                             return;
@@ -237,6 +237,10 @@ namespace BrameNo
         private void FMain_Shown(object sender, EventArgs e)
         {
             Execute();
+            // A panel that failed to start leaves the window empty, so its error is shown; a
+            // window that closed itself (mode 1) shows nothing.
+            if (prn != "" && !IsDisposed)
+                MessageBox.Show(prn, Text);
         }
 
         protected override void Dispose(bool disposing)

@@ -90,6 +90,7 @@ namespace FendezoTests
                 Assert.Contains(Path.GetFileName(replacement), mail.Data);
                 Assert.DoesNotContain(Path.GetFileName(second), mail.Data);
                 Assert.DoesNotContain(Path.GetFileName(added), mail.Data);
+                using (File.Open(first, FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
                 Ui.Find<Button>(main, "btnCancel").PerformClick();
                 Assert.True(main.IsDisposed || !main.Visible);
             }
@@ -115,11 +116,13 @@ namespace FendezoTests
         public void MissingAttachmentShowsItsError()
         {
             Ui.StoreSettings(25);
-            FMain main = Ui.StartFendezoMail("2", Key, "", "to@example.com", "", "", "S", "B", "", "25", "", "", "false", "/no/such.pdf");
+            string present = Path.GetTempFileName();
+            FMain main = Ui.StartFendezoMail("2", Key, "", "to@example.com", "", "", "S", "B", "", "25", "", "", "false", present + ";/no/such.pdf");
             Ui.Find<Button>(main, "btnSend").PerformClick();
             RichTextBox info = Ui.Find<RichTextBox>(main, "rtbxInfo");
             Assert.Equal("Nerastas failas: /no/such.pdf", info.Text);
             Assert.Equal(Color.LightPink, info.BackColor);
+            using (File.Open(present, FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
             main.Close();
         }
 
@@ -164,8 +167,10 @@ namespace FendezoTests
         [Fact]
         public void WrongKeyOrModeShowsNoWindow()
         {
-            FMain wrongKey = Ui.StartFendezoMail("2", "wrong", "x");
-            Assert.False(wrongKey.OK);
+            FMain wrongKey = null;
+            Assert.Empty(Ui.Messages(() => wrongKey = Ui.StartFendezoMail("2", "wrong", "x")));
+            Assert.True(wrongKey.IsDisposed);
+            Assert.Empty(Ui.Messages(() => wrongKey = Ui.StartFendezoMail("2", "wrong", "f", "t", "", "", "S", "B", "")));
             Assert.True(wrongKey.IsDisposed);
             FMain notNumber = Ui.StartFendezoMail("x", Key);
             Assert.False(notNumber.OK);
@@ -175,7 +180,6 @@ namespace FendezoTests
         [Fact]
         public void FewerThanTwoArgumentsListThem()
         {
-            Ui.Pump(); // Mono: the quit an earlier Application.Exit queued would end the message box's loop
             bool testFormShown = false;
             Ui.WhenShown<FTest>(form => { testFormShown = true; form.Close(); });
             string listed = Ui.Messages(() => typeof(FMain).Assembly.EntryPoint.Invoke(null, new object[] { new[] { "only" } })).Single();

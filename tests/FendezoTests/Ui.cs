@@ -50,6 +50,7 @@ namespace FendezoTests
         /// <summary>Runs action, closing each message box it shows; returns their texts.</summary>
         public static List<string> Messages(Action action)
         {
+            Pump(); // Mono: the quit an earlier Application.Exit queued would end the message box's loop
             List<string> texts = new List<string>();
             Timer closer = new Timer { Interval = 50 };
             closer.Tick += (s, e) =>

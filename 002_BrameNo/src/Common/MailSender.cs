@@ -51,7 +51,10 @@ namespace BrameNo.Common
                 if (sendInfoH != null) sendInfoH.SendText(Program.TranslateText("SEMAIL", "Prašome palaukti, vykdomas el. laiško siuntimas..."));
 
                 //kuriame laiško objektą, pridedant reikšmes
-                MailMessage message = new MailMessage();
+                // The message, its attachments and the client are disposed when the method
+                // returns, also after an error or a missing file, so the attached files are closed.
+                using MailMessage message = new MailMessage();
+                using AttachmentCollection attachments = message.Attachments;
 
                 // Here to must not be null and no element may be null, or the catch returns the
                 // exception text. Empty entries are skipped.
@@ -103,8 +106,7 @@ namespace BrameNo.Common
                 {
                     for (int i = 0; i < attachFiles.Length; i++)
                     {
-                        // The first missing file stops the send and returns its name. Attachments
-                        // opened before that are not disposed here.
+                        // The first missing file stops the send and returns its name.
                         if (File.Exists(attachFiles[i]))
                         {
                             Attachment attachment = new Attachment(attachFiles[i]);
@@ -125,7 +127,7 @@ namespace BrameNo.Common
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12;
 
                 //nurodome prisijungimo informaciją: smtp-serveris ir portas
-                SmtpClient client = new SmtpClient(host, port);
+                using SmtpClient client = new SmtpClient(host, port);
 
                 //nurodome prisijungimui naudojamą vartotoją
                 NetworkCredential credentials = new NetworkCredential(user, password);

@@ -78,10 +78,12 @@ namespace BrameNo.UC
             }
             else
             {
-                // Application.Exit returns to the caller, so the constructor goes on; ok stays
-                // false so callers can see the control was refused through OK.
+                // Application.Exit returns to the caller, so the constructor returns here, before
+                // ReadMailPars needs the controls; ok stays false so callers can see the control
+                // was refused through OK.
                 ok = false;
                 Application.Exit();
+                return;
             }
             ReadMailPars();
 
@@ -128,6 +130,7 @@ namespace BrameNo.UC
             {
                 ok = false;
                 Application.Exit();
+                return;
             }
             // Runs after FillControls, so the priority radio buttons follow the configured
             // default, not the designer's Normal.
@@ -255,7 +258,7 @@ namespace BrameNo.UC
                                     {
                                         string toolTipForControl = "";
                                         if (Program.getDictionary().TryGetValue(Tag + "_TOOLTIP", out toolTipForControl))
-                                            toolTip1.SetToolTip(control, toolTipForControl);
+                                            toolTip1.SetToolTip(control2, toolTipForControl);
                                     }
                                 }
                             }
@@ -420,7 +423,7 @@ namespace BrameNo.UC
         /// </summary>
         private void btnChangeMailSettings_Click(object sender, EventArgs e)
         {
-            FMailParameters frmMailPars = new FMailParameters();
+            using FMailParameters frmMailPars = new FMailParameters();
             // ShowDialog blocks until the settings window closes. The reload then runs even if it
             // was cancelled, and it resets the priority to the configured default, dropping the
             // user's choice.

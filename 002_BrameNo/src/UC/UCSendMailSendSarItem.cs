@@ -354,7 +354,7 @@ namespace BrameNo.UC
 
         private void btnChangeMailSettings_Click(object sender, EventArgs e)
         {
-            FMailParameters f = new FMailParameters();
+            using FMailParameters f = new FMailParameters();
             f.ShowDialog();
             // The dialog result is ignored, and the settings are always reloaded so the next send
             // uses whatever is now stored.
