@@ -8,7 +8,7 @@ using BrameNo.Common;
 namespace BrameNo.UC
 {
     /// <summary>
-    /// Formos saudoaltis valdymo elementas
+    /// El. laiško siuntimo valdymo elementas
     /// </summary>
     public class UCSendMail : UserControl
     {
@@ -33,7 +33,7 @@ namespace BrameNo.UC
         private string[] attachments;
         private BrameNo.LorveNo.MailPars mailPars;
 
-        #region UZDUOTYS
+        #region KONSTRUKTORIAI
 
         /// <summary>
         /// Ar OK
@@ -44,7 +44,7 @@ namespace BrameNo.UC
         }
 
         /// <summary>
-        /// Operaicjos valdymo elemento 
+        /// El. laiško siuntimo valdymo elementas
         /// </summary>
         /// <param name="p">Slaptazodis</param>
         /// <param name="from">Siuntejas</param>
@@ -91,7 +91,7 @@ namespace BrameNo.UC
 
 
         /// <summary>
-        /// Operaicjos valdymo elemento 
+        /// El. laiško siuntimo valdymo elementas
         /// </summary>
         /// <param name="p">Slaptazodis</param>
         /// <param name="from">Siuntejas</param>
@@ -100,10 +100,10 @@ namespace BrameNo.UC
         /// <param name="cc">Kopija</param>
         /// <param name="subject">Laisko tema</param>
         /// <param name="body">Laisko turinys</param>
-        /// <param name="host">Siuntejo banko host pavadinimas</param>
+        /// <param name="host">SMTP serverio pavadinimas</param>
         /// <param name="port">Prievadas, per kuri vyksta operacija</param>
-        /// <param name="user">Siuntejo banko vartotojo vardas</param>
-        /// <param name="password">Slaptazodis konkrecio banko siuntejo</param>
+        /// <param name="user">SMTP serverio vartotojo vardas</param>
+        /// <param name="password">SMTP serverio slaptazodis</param>
         public UCSendMail(string p, string from, string to, string bcc, string cc, string subject, string body, string host, int port, string user, string password, bool enableSSL, string attachFile, FMain parentForm)
         {
             this.parentForm = parentForm;
@@ -156,7 +156,7 @@ namespace BrameNo.UC
 
         #endregion
 
-        #region PERSO KONTS/DESTSDESTSDONS
+        #region METODAI
         private void UCSendMail_Load(object sender, EventArgs e)
         {
             btnSend.Focus();
@@ -214,17 +214,17 @@ namespace BrameNo.UC
                 // by FillControls stay.
                 if (control.Tag != null)
                 {
-                    string Tag = control.Tag.ToString();
+                    string tag = control.Tag.ToString();
                     string text = "";
                     // A missing key leaves the designer text in place.
-                    if (Program.getDictionary().TryGetValue(Tag, out text))
+                    if (Program.getDictionary().TryGetValue(tag, out text))
                         control.Text = text;
                     // Only controls that already have a tooltip get one replaced, looked up as Tag
                     // + "_TOOLTIP", e.g. "SEND_TOOLTIP".
                     if (toolTip1.GetToolTip(control) != "")
                     {
                         string toolTipForControl = "";
-                        if (Program.getDictionary().TryGetValue(Tag + "_TOOLTIP", out toolTipForControl))
+                        if (Program.getDictionary().TryGetValue(tag + "_TOOLTIP", out toolTipForControl))
                             toolTip1.SetToolTip(control, toolTipForControl);
                     }
                 }
@@ -234,14 +234,14 @@ namespace BrameNo.UC
                     {
                         if (control1.Tag != null)
                         {
-                            string Tag = control1.Tag.ToString();
+                            string tag = control1.Tag.ToString();
                             string text = "";
-                            if (Program.getDictionary().TryGetValue(Tag, out text))
+                            if (Program.getDictionary().TryGetValue(tag, out text))
                                 control1.Text = text;
                             if (toolTip1.GetToolTip(control1) != "")
                             {
                                 string toolTipForControl = "";
-                                if (Program.getDictionary().TryGetValue(Tag + "_TOOLTIP", out toolTipForControl))
+                                if (Program.getDictionary().TryGetValue(tag + "_TOOLTIP", out toolTipForControl))
                                     toolTip1.SetToolTip(control1, toolTipForControl);
                             }
                         }
@@ -250,14 +250,14 @@ namespace BrameNo.UC
                             {
                                 if (control2.Tag != null)
                                 {
-                                    string Tag = control2.Tag.ToString();
+                                    string tag = control2.Tag.ToString();
                                     string text = "";
-                                    if (Program.getDictionary().TryGetValue(Tag, out text))
+                                    if (Program.getDictionary().TryGetValue(tag, out text))
                                         control2.Text = text;
                                     if (toolTip1.GetToolTip(control2) != "")
                                     {
                                         string toolTipForControl = "";
-                                        if (Program.getDictionary().TryGetValue(Tag + "_TOOLTIP", out toolTipForControl))
+                                        if (Program.getDictionary().TryGetValue(tag + "_TOOLTIP", out toolTipForControl))
                                             toolTip1.SetToolTip(control2, toolTipForControl);
                                     }
                                 }
