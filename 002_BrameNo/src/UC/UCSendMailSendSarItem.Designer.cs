@@ -468,7 +468,7 @@ namespace BrameNo.UC
             this.MinimumSize = new System.Drawing.Size(500, 608);
             this.Name = "UCSendMailSendSarItem";
             this.Size = new System.Drawing.Size(500, 608);
-            this.Load += new System.EventHandler(this.UCSendMail_Load);
+            this.Load += new System.EventHandler(this.UCSendMailSendSarItem_Load);
             this.gbxServer.ResumeLayout(false);
             this.gbxServer.PerformLayout();
             this.gbxMessage.ResumeLayout(false);

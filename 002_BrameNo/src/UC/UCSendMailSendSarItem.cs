@@ -53,7 +53,7 @@ namespace BrameNo.UC
             }
         }
 
-        private void UCSendMail_Load(object sender, EventArgs e)
+        private void UCSendMailSendSarItem_Load(object sender, EventArgs e)
         {
             btnSend.Focus();
             ReadFromFile();
@@ -113,18 +113,10 @@ namespace BrameNo.UC
             from = mailPars.Email;
             user = mailPars.Username;
             password = mailPars.Psw;
-            {
-                tbxHostPortSSL.Text = mailPars.HostPortSSL;
-            }
-            {
-                tbxUser.Text = mailPars.UserInfo;
-            }
-            {
-                pbxPsw.Text = mailPars.PswInfo;
-            }
-            {
-                tbxFrom.Text = mailPars.Email;
-            }
+            tbxHostPortSSL.Text = mailPars.HostPortSSL;
+            tbxUser.Text = mailPars.UserInfo;
+            pbxPsw.Text = mailPars.PswInfo;
+            tbxFrom.Text = mailPars.Email;
         }
 
         private void FillControls()

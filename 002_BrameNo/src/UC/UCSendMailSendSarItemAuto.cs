@@ -85,10 +85,9 @@ namespace BrameNo.UC
             // kreipiames i DB
             ta = new DataAccess.UCSendMailSendSarItem.dsMailSendSarTableAdapters.MailSendInitSelTableAdapter();
             ta.Connection = new SqlConnection(connString);
-            DataAccess.UCSendMailSendSarItem.dsMailSendSar.MailSendInitSelDataTable dt = new DataAccess.UCSendMailSendSarItem.dsMailSendSar.MailSendInitSelDataTable();
             // The batch ID is narrowed to Int32 by an unchecked cast, so an ID above
             // Int32.MaxValue wraps to a different value.
-            dt = ta.GetData((Int32)mailSendSarID);
+            DataAccess.UCSendMailSendSarItem.dsMailSendSar.MailSendInitSelDataTable dt = ta.GetData((Int32)mailSendSarID);
             if (dt != null && dt.Count > 0)
             {
                 // ciklas per perduodamu el.laisku sarasa
@@ -101,10 +100,10 @@ namespace BrameNo.UC
                     BrameNo.LorveNo.MailMsg singleMailMsg = new BrameNo.LorveNo.MailMsg();
 
                     singleMailMsg.ToList = dt[i]["Recipients"].ToString();
-                    singleMailMsg.CCList = dt[i]["CC"].ToString(); ;
-                    singleMailMsg.BCCList = dt[i]["BCC"].ToString(); ;
-                    singleMailMsg.Subject = dt[i]["Subject"].ToString(); ;
-                    singleMailMsg.Body = dt[i]["Message"].ToString(); ;
+                    singleMailMsg.CCList = dt[i]["CC"].ToString();
+                    singleMailMsg.BCCList = dt[i]["BCC"].ToString();
+                    singleMailMsg.Subject = dt[i]["Subject"].ToString();
+                    singleMailMsg.Body = dt[i]["Message"].ToString();
                     singleMailMsg.AttachmentsList = dt[i]["AttachPath"].ToString();
 
                     // siuncia el.laiska ir grazina pranesima, jei ivyko klaida
@@ -118,9 +117,9 @@ namespace BrameNo.UC
                     // order for failure and success, and the sender settings are stored with each
                     // result.
                     if (err != "OK")
-                        ta.MailSendRezUpd((Int32)Int32.Parse(MSendSarID), DateTime.Now, err, true, false, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
+                        ta.MailSendRezUpd(Int32.Parse(MSendSarID), DateTime.Now, err, true, false, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
                     else
-                        ta.MailSendRezUpd((Int32)Int32.Parse(MSendSarID), DateTime.Now, err, false, true, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
+                        ta.MailSendRezUpd(Int32.Parse(MSendSarID), DateTime.Now, err, false, true, mailPars.Email, mailPars.Host, mailPars.Username, mailPars.SSL, mailPars.Port);
                 }
 
                 // OK is false on every path that finishes, including after a batch has been sent,
