@@ -671,15 +671,15 @@ namespace BrameNo
                 // If SSL is ticked the default is 587, otherwise 25. These defaults survive only
                 // when the port text fails to parse.
                 int prievadas = 25;
-                bool SSl = true;
+                bool ssl = true;
                 if (chxSSL.Checked)
                 {
-                    SSl = true;
+                    ssl = true;
                     prievadas = 587;
                 }
                 else
                 {
-                    SSl = false;
+                    ssl = false;
                 }
 
                 try
@@ -698,7 +698,7 @@ namespace BrameNo
                 }
                 mailPars.Host = tbxHost.Text;
                 mailPars.Port = prievadas;
-                mailPars.SSL = SSl;
+                mailPars.SSL = ssl;
                 mailPars.Email = tbxEmail.Text;
                 mailPars.Username = tbxUser.Text;
 

@@ -88,7 +88,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -105,16 +105,16 @@ namespace BrameNo
                         {
                             // A port that is not an integer falls back to 25. An SSL value other
                             // than "true" or "false" (any case) falls back to false.
-                            int? port = Int32.TryParse(args[9], out int _port) ? _port : 25;
-                            bool? enableSSL = Boolean.TryParse(args[12], out bool _enableSSL) ? _enableSSL : false;
+                            int port = Int32.TryParse(args[9], out int _port) ? _port : 25;
+                            bool enableSSL = Boolean.TryParse(args[12], out bool _enableSSL) ? _enableSSL : false;
                             Text = Program.TranslateText("FENDEZO", "Fendezo el. pašto siuntimas");
-                            AddControl(new UCSendMail(psw, args[2], args[3], args[4], args[5], args[6], args[7], args[8], port.Value, args[10], args[11], enableSSL.Value, args[13], this));
+                            AddControl(new UCSendMail(psw, args[2], args[3], args[4], args[5], args[6], args[7], args[8], port, args[10], args[11], enableSSL, args[13], this));
                         }
                         catch (System.SystemException ex)
                         {
                             // Only SystemException is caught; its message is kept in prn, shown
                             // once Execute returns, and OK reads false.
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -128,7 +128,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -144,7 +144,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -162,7 +162,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -178,7 +178,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -194,7 +194,7 @@ namespace BrameNo
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
@@ -205,14 +205,14 @@ namespace BrameNo
                     {
                         try
                         {
-                            int? port = Int32.TryParse(args[9], out int _port) ? _port : 25;
-                            bool? enableSSL = Boolean.TryParse(args[12], out bool _enableSSL) ? _enableSSL : false;
+                            int port = Int32.TryParse(args[9], out int _port) ? _port : 25;
+                            bool enableSSL = Boolean.TryParse(args[12], out bool _enableSSL) ? _enableSSL : false;
                             Text = Program.TranslateText("FENDEZO", "Fendezo el. pašto siuntimas");
-                            AddControl(new UCSendMailAuto(psw, args[2], args[3], args[4], args[5], args[6], args[7], args[8], port.Value, args[10], args[11], enableSSL.Value, args[13]));
+                            AddControl(new UCSendMailAuto(psw, args[2], args[3], args[4], args[5], args[6], args[7], args[8], port, args[10], args[11], enableSSL, args[13]));
                         }
                         catch (System.SystemException ex)
                         {
-                            prn = ex.Message.ToString();
+                            prn = ex.Message;
                             ok = false;
                             return;
                         }
