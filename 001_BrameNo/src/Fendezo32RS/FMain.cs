@@ -86,7 +86,7 @@ namespace Fendezo32RS
             // empty segment from a trailing '&' sets exit, and FMain_Load then closes the program.
             // Example: "Nr=5&Kodas=A" gives names [Nr, Kodas] and values [5, A]. The two lists
             // stay parallel by index and keep duplicates. With an empty string both lists stay
-            // null.
+            // empty.
             if (par.Length > 0)
             {
                 inputParamNames = new List<string>();
@@ -94,11 +94,11 @@ namespace Fendezo32RS
                 inputParam = par.Split('&');
                 for (int i=0; i < inputParam.Length; i++)
                 {
-                    s = inputParam[i].ToString().Split('=');
+                    s = inputParam[i].Split('=');
                     if (s.Length == 2)
                     {
-                        inputParamNames.Add((s[0]).ToString());
-                        inputParamValues.Add((s[1]).ToString());
+                        inputParamNames.Add(s[0]);
+                        inputParamValues.Add(s[1]);
                     } else
                     {
                         exit = true;
@@ -216,8 +216,8 @@ namespace Fendezo32RS
                                         string inpName = inputParamNames[j1];
                                         if (inpName == rpis[i1].Name)
                                         {
-                                            p = inputParamValues[j1].ToString();
-                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1].ToString()));
+                                            p = inputParamValues[j1];
+                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1]));
                                         }
                                     }
                                     break;
@@ -229,8 +229,8 @@ namespace Fendezo32RS
                                         string inpName = inputParamNames[j1];
                                         if (inpName == rpis[i1].Name)
                                         {
-                                            p = inputParamValues[j1].ToString();
-                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1].ToString()));
+                                            p = inputParamValues[j1];
+                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1]));
                                         }
                                     }
                                     break;
@@ -242,8 +242,8 @@ namespace Fendezo32RS
                                         string inpName = inputParamNames[j1];
                                         if (inpName == rpis[i1].Name)
                                         {
-                                            p = inputParamValues[j1].ToString();
-                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1].ToString()));
+                                            p = inputParamValues[j1];
+                                            lr.SetParameters(new ReportParameter(inpName, inputParamValues[j1]));
                                         }
                                     }
                                     break;
@@ -298,7 +298,7 @@ namespace Fendezo32RS
                                     {
                                         case "ReportName":
                                             {
-                                                subReports.Add(node[j].InnerText.ToString());
+                                                subReports.Add(node[j].InnerText);
                                                 break;
                                             }
                                     }
@@ -390,7 +390,7 @@ namespace Fendezo32RS
                                     {
                                         for (int k = 0; k < lstQueryParamNames.Count; k++)
                                         {
-                                            lstQueryParamNamesConcat = lstQueryParamNamesConcat + lstQueryParamNames[k].ToString() + "&";
+                                            lstQueryParamNamesConcat = lstQueryParamNamesConcat + lstQueryParamNames[k] + "&";
                                         }
                                     }
                                     if (lstQueryParamNamesConcat.EndsWith("&"))
@@ -489,7 +489,7 @@ namespace Fendezo32RS
                         {
                             if (inputParamNames[i2].ToUpper() == queryParamNames[i1].ToUpper())
                             {
-                                myCommand.Parameters.Add(new OleDbParameter("@" + inputParamNames[i2].ToString(), inputParamValues[i2].ToString()));
+                                myCommand.Parameters.Add(new OleDbParameter("@" + inputParamNames[i2], inputParamValues[i2]));
                             }
                         }
                     }
@@ -564,9 +564,9 @@ namespace Fendezo32RS
                                     string inpName = inputParamNames[i1];
                                     if (inpName == rpis[ir].Name)
                                     {
-                                        p = inputParamValues[i1].ToString();
+                                        p = inputParamValues[i1];
                                         ReportParameter rp = new ReportParameter(inpName);
-                                        rp.Values.Add(inputParamValues[i1].ToString());
+                                        rp.Values.Add(inputParamValues[i1]);
                                         paramArray.Add(rp);
                                         break;
                                     }
@@ -597,8 +597,7 @@ namespace Fendezo32RS
         /// </summary>
         private void Export()
         {
-            string failoTipas = "";
-            failoTipas = GetFileType();
+            string failoTipas = GetFileType();
             if (failoTipas != "")
             {
                 SaveFileDialog dialog = new SaveFileDialog();
@@ -731,21 +730,17 @@ namespace Fendezo32RS
                 string encoding = string.Empty;
                 string filenameExtension = string.Empty;
 
-                string exportTypeTxt = string.Empty;
-
-                exportTypeTxt = exportType;
-
                 byte[] bytes = null;
 
                 if (tipas == Tipas.Local)
                 {
                     // A null device info string renders with the format's defaults.
-                    bytes = viewer.LocalReport.Render(exportTypeTxt, null, out mimeType, out encoding, out filenameExtension, out streamids, out warnings);
+                    bytes = viewer.LocalReport.Render(exportType, null, out mimeType, out encoding, out filenameExtension, out streamids, out warnings);
                 } else
                 {
                     if (tipas == Tipas.Server)
                     {
-                        bytes = viewer.ServerReport.Render(exportTypeTxt, null, out mimeType, out encoding, out filenameExtension, out streamids, out warnings);
+                        bytes = viewer.ServerReport.Render(exportType, null, out mimeType, out encoding, out filenameExtension, out streamids, out warnings);
                     } else
                     {
                         return false;
@@ -807,8 +802,7 @@ namespace Fendezo32RS
                 return;
             }
 
-            string exportType, fileName, filePath;
-            bool retVal;
+            string exportType, fileName;
 
             try
             {
@@ -838,8 +832,7 @@ namespace Fendezo32RS
                 {
                     File.Delete(attachmentPath);
                 }
-                retVal = ExportFile(viewerInstance, exportType, attachmentPath);
-                if (!retVal)
+                if (!ExportFile(viewerInstance, exportType, attachmentPath))
                 {
                     return;
                 }
@@ -946,7 +939,7 @@ namespace Fendezo32RS
                         else
                         {
                             exit = true;
-                            MessageBox.Show("Nerastas " + (rdlPath).ToString() + (rdlFileName).ToString() + " failas", GlbSettings.AppName);
+                            MessageBox.Show("Nerastas " + rdlPath + rdlFileName + " failas", GlbSettings.AppName);
                         }
 
                         break;

@@ -63,16 +63,16 @@ namespace Fendezo32RS {
                             // Check the application version
                             if (versija.StartsWith(args[1].ToString())) {
 
-                                String ruoz = "";
+                                String exportFileName = "";
                                 // The mode is compared without regard to case, but args[2] is
                                 // passed to FMain unchanged.
                                 switch (args[2].ToString().ToUpper()) {
                                     case "LOCAL":
-                                        // With 6 or 8 arguments ruoz stays empty.
+                                        // With 6 or 8 arguments exportFileName stays empty.
                                         if (args.Length == 7) {
-                                            ruoz = args[6].ToString();
+                                            exportFileName = args[6].ToString();
                                         }
-                                        RunReport(args, ruoz);
+                                        RunReport(args, exportFileName);
                                         break;
                                     default:
                                         String sm2 = "Netinkamas paleidimo parametrų skaičius (" + args[2].ToString() + ")";
@@ -119,8 +119,8 @@ namespace Fendezo32RS {
         // FMain is created outside Main, so that Main itself runs without the Report Viewer
         // assembly: a runtime may resolve FMain's field types when it compiles the method that
         // creates it.
-        private static void RunReport(String[] args, String ruoz) {
-            Application.Run(new FMain(args[2].ToString(), args[3].ToString(), args[4].ToString(), args[5].ToString(), "", ruoz));
+        private static void RunReport(String[] args, String exportFileName) {
+            Application.Run(new FMain(args[2].ToString(), args[3].ToString(), args[4].ToString(), args[5].ToString(), "", exportFileName));
         }
 
         private static bool CheckIfReportViewer2010IsInstalled() {
