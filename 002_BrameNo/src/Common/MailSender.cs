@@ -65,7 +65,7 @@ namespace BrameNo.Common
 
                 // An invalid sender address throws and is reported through the catch rather than
                 // returned as "OK".
-                MailAddress fromMail = new MailAddress(from); //nurodle kas siunčia laišką
+                MailAddress fromMail = new MailAddress(from); //nurodome, kas siunčia laišką
                 message.From = fromMail;
 
                 if (bcc != null)
@@ -163,7 +163,7 @@ namespace BrameNo.Common
                 // in brackets, for example "Failure sending mail. (Unable to connect to the remote
                 // server)".
                 err_str = err_str + e.Message;
-                //paimam, jei joks innerget
+                //pridedam vidinės klaidos pranešimą, jei jis yra
                 try
                 {
                     Exception ex = e.InnerException;

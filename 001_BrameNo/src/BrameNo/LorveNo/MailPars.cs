@@ -22,7 +22,7 @@ namespace BrameNo.LorveNo {
         }
 
         // private fields
-        private string mpentr = "8m3+man";
+        private string pswEntropy = "8m3+man";
         private string host = "";
         private int port = 25;
         private bool ssl = true;
@@ -79,7 +79,7 @@ namespace BrameNo.LorveNo {
                                     // shows nothing. Other exception types propagate.
                                     this.EncPsw = sr.ReadLine();
                                     try {
-                                        Psw = DP.Unprotect(EncPsw, mpentr, DataProtectionScope.CurrentUser);
+                                        Psw = DP.Unprotect(EncPsw, pswEntropy, DataProtectionScope.CurrentUser);
                                     }
                                     catch (CryptographicException ) {
                                         this.EncPsw = "";
@@ -129,7 +129,7 @@ namespace BrameNo.LorveNo {
                 }
                 sw.WriteLine(email);
                 sw.WriteLine(username);
-                string encPsw = DP.Protect(psw, mpentr, DataProtectionScope.CurrentUser);
+                string encPsw = DP.Protect(psw, pswEntropy, DataProtectionScope.CurrentUser);
                 sw.WriteLine(encPsw);
                 sw.WriteLine(defaultPriority);
                 sw.Close();
