@@ -20,7 +20,7 @@ namespace BrameNo.UC
         private IContainer components;
         private Label lblMSG;
 
-        #region Dialogo langų kintamieji
+        #region Konstruktorius
         public UCStartMicrosoftEdgeUrl(FMain fMain, string p,string versija, string url)
         {
             this.fMain = fMain;
